@@ -1,0 +1,14 @@
+#!/usr/bin/env bash
+# Builds every part and runs all tests under Mono and Xvfb, with the stand-ins' pty library
+# preloaded. The xunit console runner runs from each test output folder, so that
+# Application.StartupPath is the folder that holds the USD*.dll device types.
+set -eu
+cd "$(dirname "$0")"
+gcc -shared -fPIC -o stubs/ptyshim.so stubs/ptyshim.c -ldl
+dotnet build SyreLix.slnx -nologo -v q
+runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48"
+export LD_PRELOAD="$PWD/stubs/ptyshim.so" MONO_IOMAP=all
+for tests in ${*:-003_SyreLix/tests/bin/Debug/net48/SyreLix.Tests.dll}; do
+  cp "$runner"/* "$(dirname "$tests")"
+  xvfb-run -a mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow
+done
