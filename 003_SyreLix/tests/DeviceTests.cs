@@ -29,7 +29,7 @@ namespace SyreLix.Tests
                 standIn.Type("turn 3");
                 Assert.True(StandIn.WaitFor(() => events.Any(e => e.Register == QSB.Register.EncoderCount && e.Value == 103)));
                 standIn.Type("inputs 5");
-                Assert.Equal(5u, qsb.StreamIO());
+                Assert.True(StandIn.WaitFor(() => qsb.StreamIO() == 5));
                 standIn.Type("inputs 4");
                 Assert.True(StandIn.WaitFor(() => events.Any(e => e.Register == QSB.Register.InputState && e.Value == 4)));
 
