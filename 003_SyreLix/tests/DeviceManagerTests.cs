@@ -5,7 +5,7 @@ using Xunit;
 
 namespace SyreLix.Tests
 {
-    public class DeviceManagerTests
+    public sealed class DeviceManagerTests : System.IDisposable
     {
         private readonly DeviceManager mManager = new DeviceManager();
         private readonly ConcurrentQueue<string> mStatus = new ConcurrentQueue<string>();
@@ -17,6 +17,11 @@ namespace SyreLix.Tests
             mManager.OnStatusUpdate += args => mStatus.Enqueue(args.Message);
             mManager.OnConnectionChanged += args => mConnections.Enqueue(args);
             mManager.OnPortChanged += args => mPortChanges.Enqueue(args);
+        }
+
+        public void Dispose()
+        {
+            mManager.Shutdown();
         }
 
         [Fact]
@@ -31,7 +36,6 @@ namespace SyreLix.Tests
             Assert.Contains("Scan complete.", mStatus);
             Assert.Contains("/dev/ttyS0", mManager.GetPortNames());
             Assert.Equal(new[] { "EQUAD", "QSB-S" }, mManager.GetDeviceTypes().Select(t => t.Product).OrderBy(p => p));
-            mManager.Shutdown();
         }
 
         [Fact]
@@ -99,7 +103,7 @@ namespace SyreLix.Tests
             using (var ignored = new StandIn("/dev/ttyUSB94"))
             using (var qsb = new StandIn("/dev/ttyUSB93"))
             {
-                Assert.True(StandIn.WaitFor(() => mConnections.Any(c => c.IsConnected)));
+                Assert.True(StandIn.WaitFor(() => mConnections.Any(c => c.IsConnected)), string.Join("\n", mStatus));
                 Assert.Equal(qsb.Link, mManager.Devices.Single().Connection);
                 Assert.Contains(mPortChanges, p => p.Connection == qsb.Link && p.IsAdded);
                 Assert.DoesNotContain(mPortChanges, p => p.Connection == ignored.Link);
@@ -108,7 +112,6 @@ namespace SyreLix.Tests
             Assert.Equal(0, mManager.Count);
             Assert.True(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
             Assert.False(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
-            mManager.Shutdown();
         }
 
         [Fact]
@@ -123,7 +126,6 @@ namespace SyreLix.Tests
                     Assert.Contains("LatencyTimer set to 1 for COM/dev/ttyUSB95.", mStatus);
                     using (var parameters = Registry.LocalMachine.OpenSubKey(ComPortLatencyManagerTests.FtdiBus + @"\" + key + @"\0000\Device Parameters"))
                         Assert.Equal(1, parameters.GetValue("LatencyTimer"));
-                    mManager.Shutdown();
                 }
             }
             finally
