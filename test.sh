@@ -8,7 +8,7 @@ gcc -shared -fPIC -o stubs/ptyshim.so stubs/ptyshim.c -ldl
 dotnet build SyreLix.slnx -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48"
 export LD_PRELOAD="$PWD/stubs/ptyshim.so" MONO_IOMAP=all
-for tests in ${*:-003_SyreLix/tests/bin/Debug/net48/SyreLix.Tests.dll}; do
+for tests in ${*:-003_SyreLix/tests/bin/Debug/net48/SyreLix.Tests.dll 001_QSBReadMultipleVB2010/tests/bin/Debug/net48/QSBReadMultipleVB2010.Tests.dll}; do
   cp "$runner"/* "$(dirname "$tests")"
   xvfb-run -a mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow
 done

@@ -50,7 +50,7 @@ if options.link:
 def finish(*_):
     if options.link and os.path.islink(options.link):
         os.remove(options.link)
-    sys.exit(0)
+    os._exit(0)
 
 
 signal.signal(signal.SIGTERM, finish)

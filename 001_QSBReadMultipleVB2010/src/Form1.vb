@@ -117,6 +117,8 @@ Public Class Form1
 
                     'Add 2 subitem for the description and the scaled value
                     item.SubItems.Add(settings.Description)
+                    ' A rebuild after a hot-plug event finds devices that already have the handler.
+                    RemoveHandler qsb.OnRegisterValueChanged, AddressOf mQsb_RegisterValueChanged
                     AddHandler qsb.OnRegisterValueChanged, AddressOf mQsb_RegisterValueChanged
                     'Read encoder value and configure.
                     Dim count As UInt32 = qsb.StreamEncoderCount(ENCODER_COUNT_THRESHOLD, OUTPUT_INTERVAL_RATE)
@@ -590,7 +592,7 @@ Public Class Form1
 
             line = sr.ReadLine
             ' Rows are read only when the first line starts with "Record".
-            Do While validFormat And Not (line Is Nothing) And lineCount <= maxDataLogItems
+            Do While validFormat And Not (line Is Nothing) And lineCount < maxDataLogItems
 
                 lineCount = lineCount + 1
                 'Read next line
@@ -602,12 +604,12 @@ Public Class Form1
                         item.SubItems.Add(lineData(col))
                     End If
                 Next
-                If Not validFormat Then
-                    Log("Error reading " + txtLogFileName.Text + ", invalid file format.")
-                End If
                 'Read next line of the input file
                 line = sr.ReadLine
             Loop
+            If Not validFormat Then
+                Log("Error reading " + txtLogFileName.Text + ", invalid file format.")
+            End If
 
             sr.Close()
 

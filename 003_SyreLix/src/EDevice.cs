@@ -13,7 +13,7 @@ namespace SyreLix
     /// with one line ("I product serial firmware initialized" or "A reg value ticks"), and sends
     /// "E reg value ticks" lines on its own for the registers it streams.
     /// </summary>
-    public abstract class EDevice : IDevice
+    public abstract class EDevice : QSB, IDevice
     {
         private SerialPort mPort;
         private volatile bool mClosing;

@@ -1,10 +1,16 @@
 namespace SyreLix
 {
     /// <summary>
-    /// Registers and I/O settings of the QSB devices.
+    /// Registers and I/O settings of the QSB devices. It is the base of the devices, so that
+    /// a device's own members name them too (Visual Basic callers reach QSB.Register through a
+    /// variable called qsb).
     /// </summary>
-    public static class QSB
+    public class QSB
     {
+        protected QSB()
+        {
+        }
+
         public enum Register
         {
             InputConfig,
