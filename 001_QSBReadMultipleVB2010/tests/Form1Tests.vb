@@ -55,8 +55,7 @@ Public Class Form1Tests
             Dim row = driver.Rows(0)
             Dim qsb = CType(row.Tag, QSB_S)
             qsb.SetTriggerOnMatch(True)
-            row.Selected = True
-            Application.DoEvents()
+            driver.Select(row)
             Assert.Equal("Left", driver.Find(Of TextBox)("txtDescription").Text)
             Assert.Equal(0.5D, driver.Find(Of NumericUpDown)("nudScaleFactor").Value)
             Assert.Equal(0, driver.Find(Of ComboBox)("cbThresholdOperator").SelectedIndex)
@@ -84,8 +83,7 @@ Public Class Form1Tests
             ' selecting the row again brings the device's match value in line with the threshold
             row.Selected = False
             qsb.SetMatch(5)
-            row.Selected = True
-            Application.DoEvents()
+            driver.Select(row)
             Assert.Equal(30UI, qsb.GetMatch())
             Assert.Equal(1, driver.Find(Of ComboBox)("cbOutputPulse").SelectedIndex)
 
@@ -178,8 +176,7 @@ Public Class Form1Tests
     Public Sub InputEdgesStartAndStopLogging()
         Using driver As New FormDriver("/dev/ttyUSB60")
             driver.Start()
-            driver.Rows(0).Selected = True
-            Application.DoEvents()
+            driver.Select(driver.Rows(0))
             driver.Find(Of CheckBox)("chkIgnoreIO").Checked = False
             driver.Find(Of CheckBox)("chkAutoSave").Checked = False
             driver.Find(Of NumericUpDown)("nudEncoderCountThreshold").Value = 1
@@ -214,8 +211,7 @@ Public Class Form1Tests
     Public Sub SettingsAreWrittenOnCloseAndReadAtTheNextStart()
         Using driver As New FormDriver("/dev/ttyUSB60")
             driver.Start()
-            driver.Rows(0).Selected = True
-            Application.DoEvents()
+            driver.Select(driver.Rows(0))
             driver.Find(Of TextBox)("txtDescription").Text = "Spindle"
             driver.Find(Of NumericUpDown)("nudScaleFactor").Value = 0.125D
             driver.Find(Of NumericUpDown)("nudSamplesToCollect").Value = 42

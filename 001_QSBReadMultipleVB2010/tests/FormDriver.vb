@@ -42,6 +42,12 @@ Public NotInheritable Class FormDriver
         End Get
     End Property
 
+    ''' <summary>Selects a device row as a click on it does.</summary>
+    Public Sub [Select](row As ListViewItem)
+        row.Selected = True
+        Application.DoEvents()
+    End Sub
+
     Public Sub Click(name As String)
         Find(Of Button)(name).PerformClick()
         Application.DoEvents()

@@ -60,8 +60,7 @@ namespace SyreLix
                 var device = (EDevice)Activator.CreateInstance(GetType());
                 try
                 {
-                    device.Open(connection, baudRate, scanSettings.Timeout);
-                    if (device.mReportedProduct == Product)
+                    if (device.Open(connection, baudRate, scanSettings.Timeout) == Product)
                     {
                         device.OnOpened?.Invoke(device, EventArgs.Empty);
                         return device;
@@ -76,9 +75,9 @@ namespace SyreLix
             return null;
         }
 
-        private string mReportedProduct;
-
-        private void Open(string connection, int baudRate, int timeout)
+        /// <summary>Opens the port and asks the device who it is.</summary>
+        /// <returns>The product the device reports.</returns>
+        private string Open(string connection, int baudRate, int timeout)
         {
             Connection = connection;
             mPort = new SerialPort(connection, baudRate) { ReadTimeout = 100, WriteTimeout = timeout };
@@ -86,10 +85,10 @@ namespace SyreLix
             mReader = new Thread(ReadLines) { IsBackground = true, Name = "EDevice " + connection };
             mReader.Start();
             var id = Command("ID", timeout);
-            mReportedProduct = id[1];
             SerialNumber = uint.Parse(id[2]);
             FirmwareVersion = id[3];
             Initialized = id[4] == "1";
+            return id[1];
         }
 
         public void Close()
