@@ -93,10 +93,15 @@ Public Class Form1Tests
         End Using
     End Sub
 
-    Private Shared Sub Run(driver As FormDriver, saved As String)
+    ''' <summary>
+    ''' Logs while the stand-in turns by 20. The run ends before the turn does, so this returns
+    ''' only once the row shows the count the turn ends on, and no count of it reaches a next run.
+    ''' </summary>
+    Private Shared Sub Run(driver As FormDriver, saved As String, turnedTo As String)
         driver.Click("btnStartLogging")
         driver.StandIns(0).Type("turn 20")
         Assert.True(FormDriver.WaitFor(Function() driver.Status = saved), driver.Status)
+        Assert.True(FormDriver.WaitFor(Function() driver.Rows(0).SubItems(2).Text = turnedTo))
     End Sub
 
     <Fact>
@@ -108,7 +113,7 @@ Public Class Form1Tests
             driver.Find(Of NumericUpDown)("nudSamplesToCollect").Value = 5
             driver.Find(Of NumericUpDown)("nudEncoderCountThreshold").Value = 2
             driver.Find(Of NumericUpDown)("nudSamplingPeriod").Value = 0
-            Run(driver, "5 samples saved to file.")
+            Run(driver, "5 samples saved to file.", "20")
             Dim lines = File.ReadAllLines(logFile)
             Assert.Equal("Record" & vbTab & "Description Value" & vbTab & "Description Input" & vbTab & "Description Value" & vbTab &
                          "Description Input" & vbTab & "TimeStamp" & vbTab & "TimeDifference", lines(0))
@@ -121,7 +126,7 @@ Public Class Form1Tests
             Assert.True(FormDriver.WaitFor(Function() driver.Rows(0).SubItems(2).Text = "21"))
 
             driver.Find(Of RadioButton)("optAppendToLogFile").Checked = True
-            Run(driver, "5 samples saved to file.")
+            Run(driver, "5 samples saved to file.", "41")
             Assert.Equal(11, File.ReadAllLines(logFile).Length)
 
             driver.Click("btnStartLogging")
