@@ -343,10 +343,11 @@ namespace SyreLix
             // never blocked by port scanning.
             mHardwareEventQueue.Enqueue(e);
 
-            if (mHardwareEventTask == null)
+            if (mHardwareEventTask == null || mHardwareEventTask.IsCompleted)
             {
-                // A worker is started only when none is recorded; the worker clears this field
-                // when it finishes so the next event starts a new one.
+                // A worker is started only when none is running; the worker clears this field
+                // when it finishes so the next event starts a new one. A worker that finishes
+                // before StartNew returns leaves its finished task recorded here.
                 mHardwareEventTask = Task.Factory.StartNew(ProcessHardwareEvents);
             }
         }

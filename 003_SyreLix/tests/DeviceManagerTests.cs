@@ -109,7 +109,8 @@ namespace SyreLix.Tests
                 Assert.DoesNotContain(mPortChanges, p => p.Connection == ignored.Link);
             }
             Assert.True(StandIn.WaitFor(() => mConnections.Any(c => !c.IsConnected)));
-            Assert.Equal(0, mManager.Count);
+            // the device leaves the list once its handlers have run
+            Assert.True(StandIn.WaitFor(() => mManager.Count == 0));
             Assert.True(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
             Assert.False(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
         }
