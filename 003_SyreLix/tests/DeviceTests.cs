@@ -61,6 +61,7 @@ namespace SyreLix.Tests
                 qsb.StreamEncoderCount(0, 50);
                 Assert.True(StandIn.WaitFor(() => counts.Count >= 3));
                 var ticks = counts.Select(c => c.TimeStamp).ToArray();
+                Assert.InRange(ticks.Length, 2, 6);
                 Assert.All(ticks.Zip(ticks.Skip(1), (a, b) => b - a), gap => Assert.True(gap >= 50));
 
                 qsb.ReadRegister(QSB.Register.EncoderCount);
