@@ -122,19 +122,20 @@ Public Class DeviceSettings
 
             'Create the serializer and the file stream
             Dim xs As New XmlSerializer(GetType(DeviceSettings))
-            Dim r As New FileStream(filename, FileMode.Open)
+            Using r As New FileStream(filename, FileMode.Open)
 
-            'Deserialize the DeviceSettings object from disk
-            ds = CType(xs.Deserialize(r), DeviceSettings)
+                'Deserialize the DeviceSettings object from disk
+                ds = CType(xs.Deserialize(r), DeviceSettings)
 
-            'Close the stream
-            r.Close()
+                'Close the stream
+                r.Close()
+            End Using
 
             'Copy all public values to that we return
             Devices = ds.Devices
             ' FileName is a public read/write property, so it is saved in the XML. Reading
-            ' replaces the current file name with whatever was stored, not the path just read.
-            FileName = ds.FileName
+            ' sets it to the path just read, not to whatever was stored, so later saves go there.
+            FileName = filename
             LogFileName = ds.LogFileName
             Overwrite = ds.Overwrite
             SamplesToCollect = ds.SamplesToCollect
@@ -154,10 +155,10 @@ Public Class DeviceSettings
     End Function
 
     'Writes this object to disk, using the settings from the fileName property
-    Public Sub Write()
-        ' The Boolean result is discarded here, so a failed save goes unreported.
-        Write(mFileName, Me)
-    End Sub
+    Public Function Write() As Boolean
+        ' The result tells the caller whether the save failed.
+        Return Write(mFileName, Me)
+    End Function
 
 
     'Writes settings to the specified file

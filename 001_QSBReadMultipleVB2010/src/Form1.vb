@@ -61,9 +61,12 @@ Public Class Form1
             'Initialize
             cbPrimaryAxis.Items.Clear()
 
-            'Create a new settings structure to start fresh
-            If mDeviceSettings Is Nothing Then mDeviceSettings = New DeviceSettings
-            mDeviceSettings.Read()
+            ' The settings are read from the file at the first build only. Later rebuilds keep
+            ' the settings edited since then.
+            If mDeviceSettings Is Nothing Then
+                mDeviceSettings = New DeviceSettings
+                mDeviceSettings.Read()
+            End If
 
             ' The manager is created only once. Later rebuilds reuse it and keep the connection
             ' handler added in Form1_Load.
@@ -405,15 +408,16 @@ Public Class Form1
 
         'Save device information
         For index As Integer = 0 To lvDevices.Items.Count - 1
-            ' Settings entries are rebuilt by list position from the displayed connection,
-            ' description and scale factor text.
-            mDeviceSettings.Devices(index) = New DeviceInfo
-            mDeviceSettings.Devices(index).Connection = lvDevices.Items(index).SubItems(0).Text
-            mDeviceSettings.Devices(index).Description = lvDevices.Items(index).SubItems(1).Text
-            mDeviceSettings.Devices(index).ScaleFactor = lvDevices.Items(index).SubItems(3).Text
+            ' Each device's entry, found by its connection (the item key), takes the displayed
+            ' description and scale factor text and keeps its threshold and logging options.
+            Dim info As DeviceInfo = mDeviceSettings.GetDeviceInfo(lvDevices.Items(index).Name)
+            info.Description = lvDevices.Items(index).SubItems(1).Text
+            info.ScaleFactor = lvDevices.Items(index).SubItems(3).Text
         Next
 
-        mDeviceSettings.Write()
+        If Not mDeviceSettings.Write() Then
+            MessageBox.Show("Could not save the settings to " + mDeviceSettings.FileName, "Error saving settings", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
 
     End Sub
 
@@ -558,60 +562,61 @@ Public Class Form1
         lvDataLog.Items.Clear()
 
         Try
-            Dim sr As New System.IO.StreamReader(txtLogFileName.Text)
-            Dim column As ColumnHeader
+            Using sr As New System.IO.StreamReader(txtLogFileName.Text)
+                Dim column As ColumnHeader
 
-            'Read header line and verify File's format
-            line = sr.ReadLine
-            ' An empty file makes ReadLine return Nothing, which throws here and is reported by
-            ' the Catch below.
-            If line.Length > 0 Then
-                Dim columnMatchError As Boolean = False
-                If line.StartsWith("Record") Then
-                    validFormat = True
-                    lineData = line.Split(vbTab)
-                    Dim colIndex As Integer = 0
-                    For Each l As String In lineData
-                        ' Each header field must appear within the existing column text at the
-                        ' same position. On the first mismatch, the columns are rebuilt from the
-                        ' file header.
-                        If Not lvDataLog.Columns(colIndex).Text.Contains(l) Then
-                            columnMatchError = True
-                            Exit For
-                        End If
-                        colIndex = colIndex + 1
-                    Next
-                    If columnMatchError Then
-                        lvDataLog.Columns.Clear()
+                'Read header line and verify File's format
+                line = sr.ReadLine
+                ' An empty file makes ReadLine return Nothing, which throws here and is reported by
+                ' the Catch below.
+                If line.Length > 0 Then
+                    Dim columnMatchError As Boolean = False
+                    If line.StartsWith("Record") Then
+                        validFormat = True
+                        lineData = line.Split(vbTab)
+                        Dim colIndex As Integer = 0
                         For Each l As String In lineData
-                            column = lvDataLog.Columns.Add(l)
+                            ' Each header field must appear within the existing column text at the
+                            ' same position. On the first mismatch, the columns are rebuilt from the
+                            ' file header.
+                            If Not lvDataLog.Columns(colIndex).Text.Contains(l) Then
+                                columnMatchError = True
+                                Exit For
+                            End If
+                            colIndex = colIndex + 1
                         Next
+                        If columnMatchError Then
+                            lvDataLog.Columns.Clear()
+                            For Each l As String In lineData
+                                column = lvDataLog.Columns.Add(l)
+                            Next
+                        End If
                     End If
                 End If
-            End If
 
-            line = sr.ReadLine
-            ' Rows are read only when the first line starts with "Record".
-            Do While validFormat And Not (line Is Nothing) And lineCount < maxDataLogItems
-
-                lineCount = lineCount + 1
-                'Read next line
-                lineData = line.Split(vbTab)
-                For col As Integer = 0 To lineData.Length - 1
-                    If col = 0 Then
-                        item = lvDataLog.Items.Add(lineData(col))
-                    Else
-                        item.SubItems.Add(lineData(col))
-                    End If
-                Next
-                'Read next line of the input file
                 line = sr.ReadLine
-            Loop
-            If Not validFormat Then
-                Log("Error reading " + txtLogFileName.Text + ", invalid file format.")
-            End If
+                ' Rows are read only when the first line starts with "Record".
+                Do While validFormat And Not (line Is Nothing) And lineCount < maxDataLogItems
 
-            sr.Close()
+                    lineCount = lineCount + 1
+                    'Read next line
+                    lineData = line.Split(vbTab)
+                    For col As Integer = 0 To lineData.Length - 1
+                        If col = 0 Then
+                            item = lvDataLog.Items.Add(lineData(col))
+                        Else
+                            item.SubItems.Add(lineData(col))
+                        End If
+                    Next
+                    'Read next line of the input file
+                    line = sr.ReadLine
+                Loop
+                If Not validFormat Then
+                    Log("Error reading " + txtLogFileName.Text + ", invalid file format.")
+                End If
+
+                sr.Close()
+            End Using
 
         Catch ex As Exception
             Log("Caught exception reading data log file to listview: " & ex.ToString)
@@ -713,11 +718,18 @@ Public Class Form1
 
         'Stel had-off of data collection
         mLoggingData = False
+        ' As at the end of a run in LogData, every device returns to the default stream.
+        RegisterForDeviceUpdates()
 
         'Update the ui accordingly
         btnStartLogging.Enabled = True
         nudSamplesToCollect.Enabled = True
         txtLogFileName.Enabled = True
+
+        'Save the samples collected so far automatically if auto-save is enabled
+        If mSamplesCollected > 0 And chkAutoSave.Checked Then
+            btnSaveCollectedSamplesToFile_Click(Nothing, Nothing)
+        End If
 
     End Sub
 
@@ -748,57 +760,58 @@ Public Class Form1
             Dim fileExists As Boolean = IO.File.Exists(txtLogFileName.Text)
             ' The append argument is the inverse of Overwrite, so Overwrite replaces the file and
             ' Append adds rows after any existing ones.
-            Dim sw As New IO.StreamWriter(txtLogFileName.Text, Not optOverwriteLogFile.Checked)
-            Dim i As Int64
+            Using sw As New IO.StreamWriter(txtLogFileName.Text, Not optOverwriteLogFile.Checked)
+                Dim i As Int64
 
-            'Write header if file does not exist, or that we are set to overwrite
-            If Not fileExists Or optOverwriteLogFile.Checked Then
-                'write the header
-                line.Append("Record")
-                For h As Integer = 0 To lvDevices.Items.Count - 1
-                    line.Append(vbTab & lvDevices.Items(h).SubItems(COL_DESCRIPTION).Text & " Value")
-                    line.Append(vbTab & lvDevices.Items(h).SubItems(COL_DESCRIPTION).Text & " Input")
-                Next
-                line.Append(vbTab & "TimeStamp" & vbTab & "TimeDifference")
-                sw.WriteLine(line.ToString)
-            End If
-
-            ' Seeding with the first sample makes the first row's time difference always 0.
-            lastTimeStamp = mSamples(0).Timestamp
-
-            For i = 0 To mSamplesCollected - 1 'Loop through and record the current value of each item.
-                line = New System.Text.StringBuilder
-
-                ' The difference is in device ticks and is converted only on output. For example,
-                ' 12 ticks × 0.001953125 = 0.0234375 s.
-                timeDiff = mSamples(i).Timestamp - lastTimeStamp
-                lastTimeStamp = mSamples(i).Timestamp
-                ' Wall-clock time is the first sample's Date.Now plus the elapsed device ticks at
-                ' 1/512 s each. For example, 1024 ticks after the first sample adds 2 seconds.
-                timeStamp = mDataStartTime.AddSeconds((mSamples(i).Timestamp - mStartTime) * QSB_TIME_PERIOD)
-                line.Append((i + 1).ToString)
-                For index As Integer = 0 To mDeviceCount - 1
-                    line.Append(vbTab & mSamples(i).ScaledValue(index).ToString)
-                    line.Append(vbTab & mSamples(i).Input(index).ToString)
-                Next
-                line.Append(vbTab & timeStamp.ToString("MM/dd/yyyy hh:mm:ss.fffff"))
-                line.Append(vbTab & (timeDiff * QSB_TIME_PERIOD).ToString)
-                sw.WriteLine(line.ToString)
-                If mDataLoggingCancelled Then
-                    Log("Data collection canceled!")
-                    Exit For
+                'Write header if file does not exist, or that we are set to overwrite
+                If Not fileExists Or optOverwriteLogFile.Checked Then
+                    'write the header
+                    line.Append("Record")
+                    For h As Integer = 0 To lvDevices.Items.Count - 1
+                        line.Append(vbTab & lvDevices.Items(h).SubItems(COL_DESCRIPTION).Text & " Value")
+                        line.Append(vbTab & lvDevices.Items(h).SubItems(COL_DESCRIPTION).Text & " Input")
+                    Next
+                    line.Append(vbTab & "TimeStamp" & vbTab & "TimeDifference")
+                    sw.WriteLine(line.ToString)
                 End If
-            Next
-            'Flush remaining data
-            sw.Flush()
-            'Close the file
-            sw.Close()
 
-            ' After a completed For loop, i is one past the last index, which equals the rows
-            ' written. For example, 5 samples run 0..4 and leave i = 5.
-            Log(i.ToString() & " samples saved to file.")
+                ' Seeding with the first sample makes the first row's time difference always 0.
+                lastTimeStamp = mSamples(0).Timestamp
 
-            btnSaveCollectedSamplesToFile.Enabled = False
+                For i = 0 To mSamplesCollected - 1 'Loop through and record the current value of each item.
+                    line = New System.Text.StringBuilder
+
+                    ' The difference is in device ticks and is converted only on output. For example,
+                    ' 12 ticks × 0.001953125 = 0.0234375 s.
+                    timeDiff = mSamples(i).Timestamp - lastTimeStamp
+                    lastTimeStamp = mSamples(i).Timestamp
+                    ' Wall-clock time is the first sample's Date.Now plus the elapsed device ticks at
+                    ' 1/512 s each. For example, 1024 ticks after the first sample adds 2 seconds.
+                    timeStamp = mDataStartTime.AddSeconds((mSamples(i).Timestamp - mStartTime) * QSB_TIME_PERIOD)
+                    line.Append((i + 1).ToString)
+                    For index As Integer = 0 To mDeviceCount - 1
+                        line.Append(vbTab & mSamples(i).ScaledValue(index).ToString)
+                        line.Append(vbTab & mSamples(i).Input(index).ToString)
+                    Next
+                    line.Append(vbTab & timeStamp.ToString("MM/dd/yyyy HH:mm:ss.fffff"))
+                    line.Append(vbTab & (timeDiff * QSB_TIME_PERIOD).ToString)
+                    sw.WriteLine(line.ToString)
+                    If mDataLoggingCancelled Then
+                        Log("Data collection canceled!")
+                        Exit For
+                    End If
+                Next
+                'Flush remaining data
+                sw.Flush()
+                'Close the file
+                sw.Close()
+
+                ' After a completed For loop, i is one past the last index, which equals the rows
+                ' written. For example, 5 samples run 0..4 and leave i = 5.
+                Log(i.ToString() & " samples saved to file.")
+
+                btnSaveCollectedSamplesToFile.Enabled = False
+            End Using
         Catch ex As Exception
             Log("Caught exception saving collected data to file: " & ex.Message)
         End Try

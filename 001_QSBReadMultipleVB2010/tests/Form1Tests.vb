@@ -134,6 +134,16 @@ Public Class Form1Tests
             Assert.Equal("No samples collected. Data logging canceled.", driver.Status)
             Assert.True(driver.Find(Of Button)("btnStartLogging").Enabled)
 
+            ' stopping a run auto-saves its samples and brings back the default stream
+            driver.Click("btnStartLogging")
+            driver.StandIns(0).Type("turn 4")
+            Assert.True(FormDriver.WaitFor(Function() driver.Find(Of Label)("lblSamplesCollected").Text = "2"))
+            driver.Click("btnStopLogging")
+            Assert.Equal("2 samples saved to file.", driver.Status)
+            Assert.Equal(13, File.ReadAllLines(logFile).Length)
+            driver.StandIns(0).Type("turn 1")
+            Assert.True(FormDriver.WaitFor(Function() driver.Rows(0).SubItems(2).Text = "46"))
+
             Dim dataLog = driver.Find(Of ListView)("lvDataLog")
             driver.Find(Of NumericUpDown)("nudMaxDataLogEntries").Value = 7
             driver.Click("btnReadLogFile")
@@ -220,25 +230,36 @@ Public Class Form1Tests
             driver.Find(Of TextBox)("txtDescription").Text = "Spindle"
             driver.Find(Of NumericUpDown)("nudScaleFactor").Value = 0.125D
             driver.Find(Of NumericUpDown)("nudSamplesToCollect").Value = 42
+            driver.Find(Of ComboBox)("cbThresholdOperator").SelectedIndex = 1
+            driver.Find(Of NumericUpDown)("nudThreshold").Value = 30
+            driver.Find(Of CheckBox)("chkStartLoggingOnInputBit").Checked = True
             driver.Close()
             Assert.Contains("Spindle", File.ReadAllText("Settings.xml"))
 
             driver.Start()
             Assert.Equal({"Spindle", "0.125"}, {driver.Rows(0).SubItems(1).Text, driver.Rows(0).SubItems(3).Text})
             Assert.Equal(42D, driver.Find(Of NumericUpDown)("nudSamplesToCollect").Value)
+            driver.Select(driver.Rows(0))
+            Assert.Equal({1D, 30D}, {driver.Find(Of ComboBox)("cbThresholdOperator").SelectedIndex, driver.Find(Of NumericUpDown)("nudThreshold").Value})
+            Assert.True(driver.Find(Of CheckBox)("chkStartLoggingOnInputBit").Checked)
         End Using
     End Sub
 
     <Fact>
     Public Sub DevicePluggedInOrRemovedRebuildsTheList()
         Using driver As New FormDriver("/dev/ttyUSB60")
+            WriteSettings()
             driver.Start()
+            driver.Select(driver.Rows(0))
+            driver.Find(Of TextBox)("txtDescription").Text = "Spindle"
             Using added As New StandIn("/dev/ttyUSB62")
                 Assert.True(FormDriver.WaitFor(Function() driver.Rows.Count = 2))
                 Assert.Equal("/dev/ttyUSB62", driver.Rows(1).Text)
             End Using
             Assert.True(FormDriver.WaitFor(Function() driver.Rows.Count = 1))
             Assert.Equal("/dev/ttyUSB60", driver.Rows(0).Text)
+            ' the rebuilds keep the settings edited since the start
+            Assert.Equal("Spindle", driver.Rows(0).SubItems(1).Text)
 
             ' after the rebuilds, each count event still takes one sample
             driver.Find(Of NumericUpDown)("nudEncoderCountThreshold").Value = 1

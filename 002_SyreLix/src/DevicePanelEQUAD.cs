@@ -160,10 +160,18 @@ namespace SyreLix {
                 toolStripStatusLabel1.Text = "Uninitialized Device. Please download and run the QSB Firmware Updater.";
                 toolStripStatusLabel1.Font = new System.Drawing.Font(this.Font, FontStyle.Bold | FontStyle.Underline);
                 toolStripStatusLabel1.ForeColor = System.Drawing.Color.Blue;
-        // This subscription is removed again in DevicePanelEQUAD_OnClosed.
+        // This subscription is removed again in DevicePanelEQUAD_OnClosed. It is removed here
+        // first too, so that Initialize rerun with no close in between adds no second one.
+        toolStripStatusLabel1.Click -= ToolStripStatusLabel1_Click;
         toolStripStatusLabel1.Click += new EventHandler(ToolStripStatusLabel1_Click);
         return;
       }
+
+      // A device initialized since an earlier Initialize, such as one updated while its port was
+      // closed, gets the configuration tab and the plain status label back.
+      tabConfiguration.Enabled = true;
+      toolStripStatusLabel1.ResetFont();
+      toolStripStatusLabel1.ResetForeColor();
 
       // Checked means Clock and Direction; unchecked means Up and Down Clock. This must match
       // toggleInputMode_CheckedChanged.
@@ -325,17 +333,18 @@ namespace SyreLix {
                         // written empty unless a row has a fourth subitem.
                         ActivityLogStreamWriter.WriteLine(itm.SubItems[0].Text + "\t" + itm.SubItems[1].Text + "\t" + itm.SubItems[2].Text + "\t" + (itm.SubItems.Count > COL_REPEAT_INDEX ? itm.SubItems[COL_REPEAT_INDEX].Text : ""));
                     }
+
+                    // The writer is flushed first so its buffered text reaches the stream before
+                    // the stream is closed. A failed write or flush is logged instead of the save.
+                    ActivityLogStreamWriter.Flush();
+                    ActivityLogFileStream.Flush();
+
+                    Log("Saved activity log to file: " + SaveFileMessageLogDialog.FileName);
                 } catch (Exception ex) {
                     Log("Caught exception saving activity data to file:" + ex.ToString());
+                } finally {
+                    ActivityLogFileStream.Close();
                 }
-
-                // The writer is flushed first so its buffered text reaches the stream before the
-                // stream is closed.
-                ActivityLogStreamWriter.Flush();
-                ActivityLogFileStream.Flush();
-                ActivityLogFileStream.Close();
-
-                Log("Saved activity log to file: " + SaveFileMessageLogDialog.FileName);
             }
 
 

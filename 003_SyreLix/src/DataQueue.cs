@@ -49,9 +49,9 @@ namespace SyreLix
 
 		public void Add (char c)
 		{
-			if (IsFull) throw new Exception ("DataQueue Overflow.");
 			lock (mQueueLock)
 			{
+				if (IsFull) throw new Exception ("DataQueue Overflow.");
 				mSize++;
 				mQueue[mHead++] = c;
 				// With capacity 4, head 3 becomes 4 and wraps to 0.
@@ -70,10 +70,10 @@ namespace SyreLix
 
 		public char Get ()
 		{
-			if (IsEmpty) throw new Exception ("DataQueue Underflow");
 			char c;
 			lock (mQueueLock)
 			{
+				if (IsEmpty) throw new Exception ("DataQueue Underflow");
 				mSize--;
 				c = mQueue[mTail++];
 				if (mTail >= mMaxSize) mTail %= mMaxSize;

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
 using System.IO.Ports;
@@ -91,7 +92,10 @@ namespace SyreLix
                             Convert.ToString(0.5, CultureInfo.InvariantCulture) +
                             " where TargetInstance ISA 'Win32_USBControllerdevice'");
 
-                // Handle what happens on a new window manager event.
+                // Handle what happens on a new window manager event. A watcher from an earlier
+                // Initialize is stopped first, so that it does not handle every event again.
+                if (mEventWatcher != null)
+                    mEventWatcher.Stop();
                 mEventWatcher = new ManagementEventWatcher(scope, QOSCOperationalEvent);
                 mEventWatcher.EventArrived += mEventWatcher_EventArrived;
 
@@ -281,7 +285,7 @@ namespace SyreLix
 
         private readonly object mDeviceListLock = new object();
         private readonly object mHardwareEventQueueLock = new object();
-        private readonly Queue<EventArrivedEventArgs> mHardwareEventQueue = new Queue<EventArrivedEventArgs>();
+        private readonly ConcurrentQueue<EventArrivedEventArgs> mHardwareEventQueue = new ConcurrentQueue<EventArrivedEventArgs>();
         private readonly List<string> mIgnoreEventsList;
         private Task mHardwareEventTask;
 
@@ -340,7 +344,8 @@ namespace SyreLix
         private void mEventWatcher_EventArrived(object sender, EventArrivedEventArgs e)
         {
             // The WMI callback only queues the event and starts a worker, so the watcher thread is
-            // never blocked by port scanning.
+            // never blocked by port scanning. The queue is a concurrent one, because it is filled
+            // here without the lock that the worker holds while it drains.
             mHardwareEventQueue.Enqueue(e);
 
             if (mHardwareEventTask == null || mHardwareEventTask.IsCompleted)
@@ -367,75 +372,80 @@ namespace SyreLix
 
             IsProcessingHardwareEvent = true;
 
-            // The queue lock is held for the whole drain, including device scans, so events keep
-            // accumulating in the queue while a scan on a new port is running.
-            lock (mHardwareEventQueueLock)
+            try
             {
-                while (mHardwareEventQueue.Count > 0)
+                // The queue lock is held for the whole drain, including device scans, so events keep
+                // accumulating in the queue while a scan on a new port is running.
+                lock (mHardwareEventQueueLock)
                 {
-                    var eventArgs = mHardwareEventQueue.Dequeue();
-                    // TargetInstance is a Win32_USBControllerDevice association, so the USB device
-                    // identity is read from its Dependent property below; a null value skips
-                    // matching but the event object is still disposed.
-                    var evt = (ManagementBaseObject)(eventArgs.NewEvent.Properties["TargetInstance"].Value);
-
-                    if (evt != null)
+                    while (mHardwareEventQueue.TryDequeue(out var eventArgs))
                     {
-                        // We got some kind of event so process it.  We're filtering on USB FT245 and USB UART.
-                        var eventType = GetConnectionEvent(eventArgs.NewEvent.ClassPath.ToString());
-                        var eventDesc = evt.Properties["Dependent"].Value.ToString();
+                        // TargetInstance is a Win32_USBControllerDevice association, so the USB device
+                        // identity is read from its Dependent property below; a null value skips
+                        // matching but the event object is still disposed.
+                        var evt = (ManagementBaseObject)(eventArgs.NewEvent.Properties["TargetInstance"].Value);
 
-                        PostStatusUpdate("Received hardware event " + eventDesc + ", " + eventType, Priority.System);
-
-                        // Only these vendor and product id patterns are acted on; any other USB
-                        // event is logged and otherwise ignored.
-                        if (eventDesc.Contains(@"USBComm\\VID_09C9&PID_0044"))
+                        if (evt != null)
                         {
-                            PostStatusUpdate("USB4 device not supported at this time in US Digital Device Explorer: " + eventType + ".", Priority.System);
+                            // We got some kind of event so process it.  We're filtering on USB FT245 and USB UART.
+                            var eventType = GetConnectionEvent(eventArgs.NewEvent.ClassPath.ToString());
+                            var eventDesc = evt.Properties["Dependent"].Value.ToString();
+
+                            PostStatusUpdate("Received hardware event " + eventDesc + ", " + eventType, Priority.System);
+
+                            // Only these vendor and product id patterns are acted on; any other USB
+                            // event is logged and otherwise ignored.
+                            if (eventDesc.Contains(@"USBComm\\VID_09C9&PID_0044"))
+                            {
+                                PostStatusUpdate("USB4 device not supported at this time in US Digital Device Explorer: " + eventType + ".", Priority.System);
+                            }
+                            else if (eventDesc.Contains(@"FTDIBUS\\VID_0403+PID_6001") || eventDesc.Contains(@"VID_04D8&PID_000A"))
+                            {
+                                // include adapters using USB-to-UART
+                                var ports = GetPortNames();
+                                // Ports are diffed against the snapshot taken at the last scan or
+                                // event, so one plug-in that raises several WMI events reports each
+                                // port only once. Ports in the ignore list never produce an added or
+                                // removed notification.
+                                var addedPorts = ports.Except(mPorts).Except(mIgnoreEventsList).ToList();
+                                var removedPorts = mPorts.Except(ports).Except(mIgnoreEventsList).ToList();
+
+                                // The snapshot is replaced before notifying, so a handler that
+                                // triggers another event compares against the new port set.
+                                mPorts = ports.ToList();
+
+                                // Removals are posted before additions, so a port that vanished and
+                                // came back under another name is closed before the new one is
+                                // scanned.
+                                foreach (var port in removedPorts)
+                                {
+                                    PostSerialDeviceRemoved(port);
+                                }
+
+                                foreach (var port in addedPorts)
+                                {
+                                    PostSerialDeviceAdded(port);
+                                }
+                            }
                         }
-                        else if (eventDesc.Contains(@"FTDIBUS\\VID_0403+PID_6001") || eventDesc.Contains(@"VID_04D8&PID_000A"))
+
+                        // Both WMI objects are disposed for every event, even when the event was not
+                        // one of the handled device types.
+                        eventArgs.NewEvent.Dispose();
+
+                        if (evt != null)
                         {
-                            // include adapters using USB-to-UART
-                            var ports = GetPortNames();
-                            // Ports are diffed against the snapshot taken at the last scan or
-                            // event, so one plug-in that raises several WMI events reports each
-                            // port only once. Ports in the ignore list never produce an added or
-                            // removed notification.
-                            var addedPorts = ports.Except(mPorts).Except(mIgnoreEventsList).ToList();
-                            var removedPorts = mPorts.Except(ports).Except(mIgnoreEventsList).ToList();
-
-                            // The snapshot is replaced before notifying, so a handler that
-                            // triggers another event compares against the new port set.
-                            mPorts = ports.ToList();
-
-                            // Removals are posted before additions, so a port that vanished and
-                            // came back under another name is closed before the new one is
-                            // scanned.
-                            foreach (var port in removedPorts)
-                            {
-                                PostSerialDeviceRemoved(port);
-                            }
-
-                            foreach (var port in addedPorts)
-                            {
-                                PostSerialDeviceAdded(port);
-                            }
+                            evt.Dispose();
                         }
-                    }
-
-                    // Both WMI objects are disposed for every event, even when the event was not
-                    // one of the handled device types.
-                    eventArgs.NewEvent.Dispose();
-
-                    if (evt != null)
-                    {
-                        evt.Dispose();
                     }
                 }
             }
-
-            IsProcessingHardwareEvent = false;
-            mHardwareEventTask = null;
+            finally
+            {
+                // The flag is reset also when a handler throws, so that later events are still handled.
+                IsProcessingHardwareEvent = false;
+                mHardwareEventTask = null;
+            }
         }
 
         private bool IsProcessingHardwareEvent { get; set; }
@@ -545,7 +555,7 @@ namespace SyreLix
                 {
                     mDevices.Remove(device);
                     // An open device is only dropped from the list here; it is not closed.
-                    OnConnectionChanged(new DeviceConnectionEventArgs(device, device.Connection, false, GetNumberDevicesOnBus(device.Connection)));
+                    OnConnectionChanged?.Invoke(new DeviceConnectionEventArgs(device, device.Connection, false, GetNumberDevicesOnBus(device.Connection)));
                 }
             }
         }
@@ -1131,6 +1141,7 @@ namespace SyreLix
                     }
                     catch (Exception ex)
                     {
+                        devType.OnError -= DevType_OnError;
                         if (cancellationToken.IsCancellationRequested)
                             break;
 

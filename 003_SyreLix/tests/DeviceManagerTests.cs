@@ -113,6 +113,14 @@ namespace SyreLix.Tests
             Assert.True(StandIn.WaitFor(() => mManager.Count == 0));
             Assert.True(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
             Assert.False(mManager.RemovePortNameFromIgnoreEventsList("/dev/ttyUSB94"));
+
+            // a subscriber that throws does not end hot-plug
+            var thrown = false;
+            mManager.OnConnectionChanged += args => { if (!thrown) { thrown = true; throw new System.InvalidOperationException(); } };
+            using (new StandIn("/dev/ttyUSB90"))
+                Assert.True(StandIn.WaitFor(() => thrown));
+            using (new StandIn("/dev/ttyUSB89"))
+                Assert.True(StandIn.WaitFor(() => mManager.Devices.Any(d => d.Connection == "/dev/ttyUSB89")));
         }
 
         [Fact]
