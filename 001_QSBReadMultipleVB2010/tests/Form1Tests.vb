@@ -265,7 +265,10 @@ Public Class Form1Tests
             driver.Find(Of NumericUpDown)("nudEncoderCountThreshold").Value = 1
             driver.Find(Of NumericUpDown)("nudSamplingPeriod").Value = 0
             driver.Click("btnStartLogging")
-            driver.StandIns(0).Type("turn 2")
+            ' one count at a time: the stand-in reports at most one count a tick
+            driver.StandIns(0).Type("turn 1")
+            Assert.True(FormDriver.WaitFor(Function() driver.Rows(0).SubItems(2).Text = "1"))
+            driver.StandIns(0).Type("turn 1")
             Assert.True(FormDriver.WaitFor(Function() driver.Rows(0).SubItems(2).Text = "2"))
             Application.DoEvents()
             Assert.Equal("2", driver.Find(Of Label)("lblSamplesCollected").Text)
