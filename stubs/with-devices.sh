@@ -6,7 +6,7 @@
 # Usage: bash stubs/with-devices.sh PROGRAM.exe PRODUCT...
 set -eu
 here=$(cd "$(dirname "$0")" && pwd)
-program=$(realpath "$1"); shift
+program=$(realpath -m "$1"); shift
 gcc -shared -fPIC -o "$here/ptyshim.so" "$here/ptyshim.c" -ldl
 dotnet build "$here/../SyreLix.slnx" -nologo -v q >/dev/null
 pids=()
