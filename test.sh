@@ -9,8 +9,20 @@ gcc -shared -fPIC -o stubs/ptyshim.so stubs/ptyshim.c -ldl
 dotnet build SyreLix.slnx -nologo -v q
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48"
 export LD_PRELOAD="$PWD/stubs/ptyshim.so" MONO_IOMAP=all
+set -o pipefail
+log=$(mktemp)
+trap 'rm -f "$log"' EXIT
 for tests in ${*:-003_SyreLix/tests/bin/Debug/net48/SyreLix.Tests.dll 001_QSBReadMultipleVB2010/tests/bin/Debug/net48/QSBReadMultipleVB2010.Tests.dll}; do
   cp "$runner"/* "$(dirname "$tests")"
-  timeout -k 10 300 xvfb-run -a mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow ||
-    { echo "test.sh: $tests failed, crashed or ran over its time limit (exit $?)"; exit 1; }
+  # Mono on these machines now and then cannot open the Xvfb display at all, or crashes in its
+  # own runtime (as when it unloads the tests' domain at the end) and prints its native crash
+  # report; a runner that failed for that alone runs again, up to three times in all.
+  for try in 1 2 3; do
+    status=0
+    timeout -k 10 300 xvfb-run -a mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow 2>&1 |
+      tee "$log" || status=$?
+    [ "$status" != 0 ] && grep -qE "Could not open display|Native Crash Reporting" "$log" || break
+    echo "test.sh: Mono could not open the display or crashed; running $tests again"
+  done
+  [ "$status" = 0 ] || { echo "test.sh: $tests failed, crashed or ran over its time limit (exit $status)"; exit 1; }
 done
