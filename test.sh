@@ -14,15 +14,16 @@ log=$(mktemp)
 trap 'rm -f "$log"' EXIT
 for tests in ${*:-003_SyreLix/tests/bin/Debug/net48/SyreLix.Tests.dll 001_QSBReadMultipleVB2010/tests/bin/Debug/net48/QSBReadMultipleVB2010.Tests.dll}; do
   cp "$runner"/* "$(dirname "$tests")"
-  # Mono on these machines now and then cannot open the Xvfb display at all, or crashes in its
-  # own runtime (as when it unloads the tests' domain at the end) and prints its native crash
-  # report; a runner that failed for that alone runs again, up to three times in all.
+  # Mono now and then crashes in its own runtime (as when it unloads the tests' domain at the
+  # end) and prints its native crash report; a runner that failed for that alone runs again, up
+  # to three times in all. Xvfb runs with -noreset: a server that resets whenever its last client
+  # has gone drops a connection made during the reset, and Mono then cannot open the display.
   for try in 1 2 3; do
     status=0
-    timeout -k 10 300 xvfb-run -a mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow 2>&1 |
+    timeout -k 10 300 xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$(dirname "$tests")/xunit.console.exe" "$tests" -noshadow 2>&1 |
       tee "$log" || status=$?
-    [ "$status" != 0 ] && grep -qE "Could not open display|Native Crash Reporting" "$log" || break
-    echo "test.sh: Mono could not open the display or crashed; running $tests again"
+    [ "$status" != 0 ] && grep -q "Native Crash Reporting" "$log" || break
+    echo "test.sh: Mono crashed; running $tests again"
   done
   [ "$status" = 0 ] || { echo "test.sh: $tests failed, crashed or ran over its time limit (exit $status)"; exit 1; }
 done

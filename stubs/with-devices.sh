@@ -21,4 +21,4 @@ done
 sleep 1
 cd "$(dirname "$program")"
 export LD_PRELOAD="$here/ptyshim.so" MONO_IOMAP=all
-if [ -n "${DISPLAY:-}" ]; then mono "$program"; else xvfb-run -a mono "$program"; fi
+if [ -n "${DISPLAY:-}" ]; then mono "$program"; else xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$program"; fi
