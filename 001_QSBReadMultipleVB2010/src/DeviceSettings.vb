@@ -24,7 +24,7 @@ Public Class DeviceInfo
 
     Public Connection As String = "COM1"
     Public Description As String = "Description"
-    Public ScaleFactor As Double = "1.0"
+    Public ScaleFactor As Double = 1.0
     Public ThresholdOperator As eThresholdOperator = eThresholdOperator.Disabled
     Public Threshold As Double = 0.0
     Public PulseWidth As UInteger = 1

@@ -89,7 +89,6 @@ Public Class Form1
             lvDevices.Items.Clear()
             lvDataLog.Columns.Clear()
             'Create data log columns
-            column = New ColumnHeader
             ' The data log starts with a Record column, followed by one column per device added in
             ' the loop.
             column = lvDataLog.Columns.Add("Record")
@@ -151,9 +150,8 @@ Public Class Form1
                     mDeviceCount = mDeviceCount + 1
 
                     'Add a column to the Data Log FOR EACH SUCH DEVICE
-                    column = New ColumnHeader
-                    column = lvDataLog.Columns.Add(lvDevices.Columns(1).Text)
-                    column.Width = lvDevices.Columns(1).Width
+                    column = lvDataLog.Columns.Add(lvDevices.Columns(COL_DESCRIPTION).Text)
+                    column.Width = lvDevices.Columns(COL_DESCRIPTION).Width
                 End If
 
             Next
@@ -203,7 +201,7 @@ Public Class Form1
         Dim item As ListViewItem
         Dim int32Count As Int64
 
-        format = New String(CType("F0", Char()))
+        format = "F0"
         int32Count = newCount And &HFFFFFFFF
         item = lvDevices.Items.Item(key)
         If Not item Is Nothing Then
@@ -218,7 +216,7 @@ Public Class Form1
                 ' The scale factor is read back from the list text rather than from settings, so
                 ' the column text is what drives scaling. For example, factor 0.5 and count 1000
                 ' show as 500.0.
-                item.SubItems(COL_SCALED_VALUE).Text = (CDbl(item.SubItems(COL_SCALE_FACTOR).Text) * CDbl(int32Count.ToString)).ToString(format)
+                item.SubItems(COL_SCALED_VALUE).Text = (CDbl(item.SubItems(COL_SCALE_FACTOR).Text) * int32Count).ToString(format)
 
                 If CDbl(item.SubItems(COL_MINIMUM).Text) > CDbl(item.SubItems(COL_SCALED_VALUE).Text) Then
                     item.SubItems(COL_MINIMUM).Text = item.SubItems(COL_SCALED_VALUE).Text
@@ -411,8 +409,8 @@ Public Class Form1
             ' Each device's entry, found by its connection (the item key), takes the displayed
             ' description and scale factor text and keeps its threshold and logging options.
             Dim info As DeviceInfo = mDeviceSettings.GetDeviceInfo(lvDevices.Items(index).Name)
-            info.Description = lvDevices.Items(index).SubItems(1).Text
-            info.ScaleFactor = lvDevices.Items(index).SubItems(3).Text
+            info.Description = lvDevices.Items(index).SubItems(COL_DESCRIPTION).Text
+            info.ScaleFactor = lvDevices.Items(index).SubItems(COL_SCALE_FACTOR).Text
         Next
 
         If Not mDeviceSettings.Write() Then
@@ -563,7 +561,6 @@ Public Class Form1
 
         Try
             Using sr As New System.IO.StreamReader(txtLogFileName.Text)
-                Dim column As ColumnHeader
 
                 'Read header line and verify File's format
                 line = sr.ReadLine
@@ -588,7 +585,7 @@ Public Class Form1
                         If columnMatchError Then
                             lvDataLog.Columns.Clear()
                             For Each l As String In lineData
-                                column = lvDataLog.Columns.Add(l)
+                                lvDataLog.Columns.Add(l)
                             Next
                         End If
                     End If
@@ -663,7 +660,7 @@ Public Class Form1
                     ' which is also the lvDevices item key.
                     mLoggingKey = qsb.Connection
                 Else
-                    qsb.StreamEncoderCount(1, 0)
+                    qsb.StreamEncoderCount(ENCODER_COUNT_THRESHOLD, OUTPUT_INTERVAL_RATE)
 
                 End If
 
