@@ -86,17 +86,17 @@ namespace SyreLix
 
                 // Both creation and deletion events match __InstanceOperationEvent;
                 // GetConnectionEvent tells them apart by class name.
-                WqlEventQuery QOSCOperationalEvent =
+                WqlEventQuery usbDeviceEventQuery =
                         new WqlEventQuery(
                             "select * from __InstanceOperationEvent within " +
                             Convert.ToString(0.5, CultureInfo.InvariantCulture) +
                             " where TargetInstance ISA 'Win32_USBControllerdevice'");
 
-                // Handle what happens on a new window manager event. A watcher from an earlier
+                // Handle what happens on a new WMI event. A watcher from an earlier
                 // Initialize is stopped first, so that it does not handle every event again.
                 if (mEventWatcher != null)
                     mEventWatcher.Stop();
-                mEventWatcher = new ManagementEventWatcher(scope, QOSCOperationalEvent);
+                mEventWatcher = new ManagementEventWatcher(scope, usbDeviceEventQuery);
                 mEventWatcher.EventArrived += mEventWatcher_EventArrived;
 
                 // Start listen for events.
@@ -1096,9 +1096,6 @@ namespace SyreLix
                 // type's scan product, product, or class name.
                 if (deviceTypeFilterStrings == null || deviceTypeFilterStrings.Contains(ALL) || deviceTypeFilterStrings.Contains(productType) || deviceTypeFilterStrings.Contains(devType.Product) || deviceTypeFilterStrings.Contains(devType.GetType().Name))
                 {
-                    // make a copy of the reference to the type to be natural for nested closures below.
-                    var dType = devType;
-
                     try
                     {
                         ScanSettings devScanSettings = null;
@@ -1116,7 +1113,7 @@ namespace SyreLix
                         else
                         {
                             // there weren't any device scan settings passed in, so just use the default for the device type
-                            devScanSettings = dType.ScanSettings;
+                            devScanSettings = devType.ScanSettings;
                         }
 
                         PostStatusUpdate("Scanning device type " + productType + " on " + connection, Priority.System);
@@ -1148,8 +1145,8 @@ namespace SyreLix
                         PostStatusUpdate("Exception connecting to device on " + connection + ":\n" + ex.Message, Priority.System);
                         // A failed attempt closes the prototype if it was left open, so the next
                         // type can use the port.
-                        if (dType != null && dType.IsOpen)
-                            dType.Close();
+                        if (devType != null && devType.IsOpen)
+                            devType.Close();
                     }
                 }
             }
