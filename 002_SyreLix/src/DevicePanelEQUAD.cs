@@ -160,22 +160,23 @@ namespace SyreLix {
                 toolStripStatusLabel1.Text = "Uninitialized Device. Please download and run the QSB Firmware Updater.";
                 toolStripStatusLabel1.Font = new System.Drawing.Font(this.Font, FontStyle.Bold | FontStyle.Underline);
                 toolStripStatusLabel1.ForeColor = System.Drawing.Color.Blue;
-        // This subscription is removed again in DevicePanelEQUAD_OnClosed. It is removed here
-        // first too, so that Initialize rerun with no close in between adds no second one.
-        toolStripStatusLabel1.Click -= ToolStripStatusLabel1_Click;
-        toolStripStatusLabel1.Click += new EventHandler(ToolStripStatusLabel1_Click);
-        return;
-      }
+                // This subscription is removed again in DevicePanelEQUAD_OnClosed. It is removed
+                // here first too, so that Initialize rerun with no close in between adds no second
+                // one.
+                toolStripStatusLabel1.Click -= ToolStripStatusLabel1_Click;
+                toolStripStatusLabel1.Click += new EventHandler(ToolStripStatusLabel1_Click);
+                return;
+            }
 
-      // A device initialized since an earlier Initialize, such as one updated while its port was
-      // closed, gets the configuration tab and the plain status label back.
-      tabConfiguration.Enabled = true;
-      toolStripStatusLabel1.ResetFont();
-      toolStripStatusLabel1.ResetForeColor();
+            // A device initialized since an earlier Initialize, such as one updated while its port
+            // was closed, gets the configuration tab and the plain status label back.
+            tabConfiguration.Enabled = true;
+            toolStripStatusLabel1.ResetFont();
+            toolStripStatusLabel1.ResetForeColor();
 
-      // Checked means Clock and Direction; unchecked means Up and Down Clock. This must match
-      // toggleInputMode_CheckedChanged.
-      toggleInputMode.Checked = this.EQUAD.InputMode == EQUAD.eInputMode.ClockAndDirection;
+            // Checked means Clock and Direction; unchecked means Up and Down Clock. This must match
+            // toggleInputMode_CheckedChanged.
+            toggleInputMode.Checked = this.EQUAD.InputMode == EQUAD.eInputMode.ClockAndDirection;
             // Checked means Rising Edge; unchecked means Falling Edge.
             toggleInputPolarity.Checked = (this.EQUAD.InputTriggerPolarity == EQUAD.eInputTriggerPolarity.RisingEdge);
             // Checked means X4 output; unchecked means X1.
@@ -331,7 +332,7 @@ namespace SyreLix {
                     foreach (ListViewItem itm in lvActivity.Items) {
                         // Rows built by Log carry only three subitems, so the Repeat column is
                         // written empty unless a row has a fourth subitem.
-                        ActivityLogStreamWriter.WriteLine(itm.SubItems[0].Text + "\t" + itm.SubItems[1].Text + "\t" + itm.SubItems[2].Text + "\t" + (itm.SubItems.Count > COL_REPEAT_INDEX ? itm.SubItems[COL_REPEAT_INDEX].Text : ""));
+                        ActivityLogStreamWriter.WriteLine(itm.SubItems[0].Text + "\t" + itm.SubItems[1].Text + "\t" + itm.SubItems[COL_DESCRIPTION_INDEX].Text + "\t" + (itm.SubItems.Count > COL_REPEAT_INDEX ? itm.SubItems[COL_REPEAT_INDEX].Text : ""));
                     }
 
                     // The writer is flushed first so its buffered text reaches the stream before
